@@ -7,6 +7,7 @@ Public Class frmMain
     Dim tunCOM(2) As Short
     Dim ptr As Integer
     Dim loadCount As Short
+    Dim serial As New Rs232
 
     Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Short
     Private Declare Sub CopyMemoryRead Lib "kernel32" Alias "RtlMoveMemory" (ByRef Destination As Long, ByVal Source As Int32, ByVal Length As Int32)

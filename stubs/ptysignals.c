@@ -1,0 +1,27 @@
+/* Stand-in for a serial port's modem lines (DTR, RTS, CTS...) on a pseudo-terminal, which has
+   none: Mono's SerialPort sets DTR when it opens a port and fails where the device can't. Loaded
+   with LD_PRELOAD, this lets those ioctl calls succeed on a pseudo-terminal, with no line set. */
+#define _GNU_SOURCE
+#include <dlfcn.h>
+#include <errno.h>
+#include <stdarg.h>
+#include <sys/ioctl.h>
+
+int ioctl(int fd, unsigned long request, ...)
+{
+    static int (*real_ioctl)(int, unsigned long, void *);
+    va_list args;
+    va_start(args, request);
+    void *argument = va_arg(args, void *);
+    va_end(args);
+    if (!real_ioctl)
+        real_ioctl = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
+    int result = real_ioctl(fd, request, argument);
+    if (result == -1 && errno == ENOTTY
+        && (request == TIOCMGET || request == TIOCMSET || request == TIOCMBIS || request == TIOCMBIC)) {
+        if (request == TIOCMGET)
+            *(int *)argument = 0;
+        return 0;
+    }
+    return result;
+}
