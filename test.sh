@@ -8,7 +8,7 @@ out=tests/bin/Debug/net48
 export COM_PORT_DIR=$(mktemp -d) LD_PRELOAD=$PWD/$out/libptysignals.so
 set +e
 mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    $out/SerialController.Tests.exe -parallel none "$@" | tee /tmp/xunit.log
+    $out/SerialController.Tests.exe -parallel none -noshadow "$@" | tee /tmp/xunit.log
 status=${PIPESTATUS[0]}
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/echo "$((\1-\2-\3-\4)) passed, $((\2+\3)) failed"/p' /tmp/xunit.log | bash
 exit $status

@@ -52,7 +52,15 @@ Public Class FormDriver
     End Sub
 
     Public Function StartStandIn(ByVal name As String, ByVal args As String) As StandIn
-        Dim standIn As New StandIn(IO.Path.Combine(Folder, name), args)
+        Return Track(New StandIn(IO.Path.Combine(Folder, name), args))
+    End Function
+
+    ''' <summary>Starts the tests' own program (ChildProgram) with these arguments.</summary>
+    Public Function StartProgram(ByVal args As String) As StandIn
+        Return Track(New StandIn("mono", """" & IO.Path.Combine(Folder, "SerialController.Tests.exe") & """ " & args))
+    End Function
+
+    Private Function Track(ByVal standIn As StandIn) As StandIn
         standIns.Add(standIn)
         Return standIn
     End Function
@@ -106,6 +114,16 @@ Public Class StandIn
             Threading.Thread.Sleep(10)
         End While
     End Sub
+
+    ''' <summary>Waits for an output line that fits and gives it.</summary>
+    Public Function WaitForLine(ByVal fits As Func(Of String, Boolean), Optional ByVal seconds As Integer = 10) As String
+        Dim deadline As Date = Date.Now.AddSeconds(seconds)
+        While Not Lines.Any(fits) And Date.Now < deadline
+            Threading.Thread.Sleep(20)
+        End While
+        Assert.Contains(Lines, New Predicate(Of String)(Function(line) fits(line)))
+        Return Lines.First(fits)
+    End Function
 
     ''' <summary>Gives the stand-in a line on its input and waits for its answer.</summary>
     Public Sub Send(ByVal line As String)

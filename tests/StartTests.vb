@@ -12,4 +12,38 @@ Public Class StartTests
             Assert.Equal("", driver.Start().TextBox1.Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub BothListsShowThePortsThatAreThere()
+        Using driver As New FormDriver
+            driver.StartStandIn("receiver", "5 202")
+            driver.StartStandIn("receiver", "3 245")
+            Dim form As frmMain = driver.Start()
+            Assert.Equal({"COM3", "COM5"}, form.TunerList0.Items.Cast(Of String))
+            Assert.Equal({"COM3", "COM5"}, form.TunerList1.Items.Cast(Of String))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsTheSavedChoicesOrElseTheDesignersDefaults()
+        Using driver As New FormDriver
+            driver.StartStandIn("receiver", "3 245")
+            driver.StartStandIn("receiver", "5 202")
+            Dim form As frmMain = driver.Start()
+            Assert.Equal(-1, form.TunerList0.SelectedIndex)
+            Assert.Equal(-1, form.TunerList1.SelectedIndex)
+            Assert.True(form.chkNew.Checked)
+            Assert.False(form.chkAuto.Checked)
+
+            Dim settings As New AppSettings(AppSettings.Config.SharedFile)
+            For Each pair As String() In {({"Tuner0COM", "3"}), ({"Tuner1COM", "5"}), ({"NewC", "2"}), ({"Auto", "1"})}
+                settings.SaveSetting(pair(0), pair(1))
+            Next
+            form = driver.Start()
+            Assert.Equal("COM3", form.TunerList0.SelectedItem)
+            Assert.Equal("COM5", form.TunerList1.SelectedItem)
+            Assert.False(form.chkNew.Checked)
+            Assert.True(form.chkAuto.Checked)
+        End Using
+    End Sub
 End Class
