@@ -632,6 +632,7 @@ Public Class frmMain
             Exit Sub
         End If
         Dim chans(2) As Short
+        ptr = MapViewOfFile(OpenFileMapping(4, 0, "TunerTracker"), 4, 0, 0, 10)
         chans = getChans()
         If chans Is Nothing Then
             MsgBox("TunerTracker.dll improperly installed")
