@@ -10,7 +10,8 @@ Public Class FormDriver
     Implements IDisposable
 
     Public Shared ReadOnly SettingsFile As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "SerialController", "settings.txt")
-    Public Const ServiceKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\Media Center\Service"
+    ' Written as frmMain writes it, so that Mono's cache of the key is the one dropped.
+    Public Const ServiceKey = "SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Media Center\\Service"
     Public Shared ReadOnly Folder As String = IO.Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly standIns As New List(Of StandIn)
