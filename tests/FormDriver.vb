@@ -1,6 +1,3 @@
-Imports System.Diagnostics
-Imports System.Reflection
-
 ''' <summary>
 ''' Drives frmMain as the program joins it, on the X display, closing each message box it shows
 ''' and keeping its text. Each driver starts with no settings file, no registry key and an empty
