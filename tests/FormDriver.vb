@@ -53,6 +53,11 @@ Public Class FormDriver
         Return Track(New StandIn(IO.Path.Combine(Folder, name), args))
     End Function
 
+    ''' <summary>Starts receivers on COM3 at channel 245 and on COM5 at channel 202.</summary>
+    Public Function StartReceivers() As StandIn()
+        Return {StartStandIn("receiver", "3 245"), StartStandIn("receiver", "5 202")}
+    End Function
+
     ''' <summary>Starts the tests' own program (ChildProgram) with these arguments.</summary>
     Public Function StartProgram(ByVal args As String) As StandIn
         Return Track(New StandIn("mono", """" & IO.Path.Combine(Folder, "SerialController.Tests.exe") & """ " & args))

@@ -2,8 +2,8 @@ Public Class ReceiverTests
     <Fact>
     Public Sub TestSendsChannel123ToTheChosenPortOrAsksForOne()
         Using driver As New FormDriver
-            Dim receiver3 As StandIn = driver.StartStandIn("receiver", "3 245")
-            Dim receiver5 As StandIn = driver.StartStandIn("receiver", "5 202")
+            Dim receivers As StandIn() = driver.StartReceivers()
+            Dim receiver3 As StandIn = receivers(0), receiver5 As StandIn = receivers(1)
             Dim form As frmMain = driver.Start()
             Assert.Equal("Select a COM port for tuner 1", driver.Click(form.butTest0))
             Assert.Equal("Select a COM port for tuner 2", driver.Click(form.butTest1))
@@ -23,8 +23,8 @@ Public Class ReceiverTests
     <InlineData(False)>
     Public Sub RunSendsEachTunersChannelToItsReceiver(ByVal newCommands As Boolean)
         Using driver As New FormDriver
-            Dim receiver3 As StandIn = driver.StartStandIn("receiver", "3 245")
-            Dim receiver5 As StandIn = driver.StartStandIn("receiver", "5 202")
+            Dim receivers As StandIn() = driver.StartReceivers()
+            Dim receiver3 As StandIn = receivers(0), receiver5 As StandIn = receivers(1)
             Dim mediaCenter As StandIn = driver.StartStandIn("mediacenter", "202 245")
             Dim form As frmMain = driver.Start()
             form.chkNew.Checked = newCommands
@@ -48,8 +48,7 @@ Public Class ReceiverTests
     <InlineData(False)>
     Public Sub AutoSetChoosesThePortWhoseReceiverIsOnEachTunersChannel(ByVal newCommands As Boolean)
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "3 245")
-            driver.StartStandIn("receiver", "5 202")
+            driver.StartReceivers()
             driver.StartStandIn("mediacenter", "202 245")
             Dim form As frmMain = driver.Start()
             form.chkNew.Checked = newCommands
@@ -62,8 +61,8 @@ Public Class ReceiverTests
     <Fact>
     Public Sub APortWithNoReceiverOrNoAnswerIsLoggedAndTrackingGoesOn()
         Using driver As New FormDriver
-            Dim receiver3 As StandIn = driver.StartStandIn("receiver", "3 245")
-            Dim receiver5 As StandIn = driver.StartStandIn("receiver", "5 202")
+            Dim receivers As StandIn() = driver.StartReceivers()
+            Dim receiver3 As StandIn = receivers(0), receiver5 As StandIn = receivers(1)
             Dim mediaCenter As StandIn = driver.StartStandIn("mediacenter", "202 245")
             Dim form As frmMain = driver.Start()
             form.TunerList0.SelectedItem = "COM3"

@@ -14,8 +14,7 @@ Public Class StartTests
     <Fact>
     Public Sub BothListsShowThePortsThatAreThere()
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "5 202")
-            driver.StartStandIn("receiver", "3 245")
+            driver.StartReceivers()
             Dim form As frmMain = driver.Start()
             Assert.Equal({"COM3", "COM5"}, form.TunerList0.Items.Cast(Of String))
             Assert.Equal({"COM3", "COM5"}, form.TunerList1.Items.Cast(Of String))
@@ -25,8 +24,7 @@ Public Class StartTests
     <Fact>
     Public Sub StartShowsTheSavedChoicesOrElseTheDesignersDefaults()
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "3 245")
-            driver.StartStandIn("receiver", "5 202")
+            driver.StartReceivers()
             Dim form As frmMain = driver.Start()
             Assert.Equal(-1, form.TunerList0.SelectedIndex)
             Assert.Equal(-1, form.TunerList1.SelectedIndex)

@@ -30,8 +30,7 @@ Public Class RunTests
     <Fact>
     Public Sub RunRefusesWithoutTwoPortsOrMediaCenterAndSavesNothing()
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "3 245")
-            driver.StartStandIn("receiver", "5 202")
+            driver.StartReceivers()
             Dim form As frmMain = driver.Start()
             Assert.Equal("Select a COM port for tuner 1", driver.Click(form.butRun))
             form.TunerList0.SelectedItem = "COM3"
@@ -48,8 +47,7 @@ Public Class RunTests
     <Fact>
     Public Sub RunSavesTheChoicesThatTheNextStartShows()
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "3 245")
-            driver.StartStandIn("receiver", "5 202")
+            driver.StartReceivers()
             driver.StartStandIn("mediacenter", "202 245")
             Dim form As frmMain = driver.Start()
             form.TunerList0.SelectedItem = "COM5"
@@ -101,8 +99,7 @@ Public Class RunTests
     <Fact>
     Public Sub AutorunWithSlashHStartsTrackingOnceMediaCenterIsThere()
         Using driver As New FormDriver
-            driver.StartStandIn("receiver", "3 245")
-            driver.StartStandIn("receiver", "5 202")
+            driver.StartReceivers()
             driver.StartStandIn("mediacenter", "202 245")
             Dim settings As New AppSettings(AppSettings.Config.SharedFile)
             settings.SaveSetting("Tuner0COM", "5")
