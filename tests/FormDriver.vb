@@ -49,6 +49,14 @@ Public Class FormDriver
         Assert.Equal(expected, value())
     End Sub
 
+    ''' <summary>Checks the ports and check boxes that the form shows as chosen.</summary>
+    Public Shared Sub AssertChoices(ByVal form As frmMain, ByVal tuner1 As String, ByVal tuner2 As String, ByVal newCommands As Boolean, ByVal autorun As Boolean)
+        Assert.Equal(tuner1, form.TunerList0.SelectedItem)
+        Assert.Equal(tuner2, form.TunerList1.SelectedItem)
+        Assert.Equal(newCommands, form.chkNew.Checked)
+        Assert.Equal(autorun, form.chkAuto.Checked)
+    End Sub
+
     Public Function StartStandIn(ByVal name As String, ByVal args As String) As StandIn
         Return Track(New StandIn(IO.Path.Combine(Folder, name), args))
     End Function

@@ -25,21 +25,13 @@ Public Class StartTests
     Public Sub StartShowsTheSavedChoicesOrElseTheDesignersDefaults()
         Using driver As New FormDriver
             driver.StartReceivers()
-            Dim form As frmMain = driver.Start()
-            Assert.Equal(-1, form.TunerList0.SelectedIndex)
-            Assert.Equal(-1, form.TunerList1.SelectedIndex)
-            Assert.True(form.chkNew.Checked)
-            Assert.False(form.chkAuto.Checked)
+            FormDriver.AssertChoices(driver.Start(), Nothing, Nothing, True, False)
 
             Dim settings As New AppSettings(AppSettings.Config.SharedFile)
             For Each pair As String() In {({"Tuner0COM", "3"}), ({"Tuner1COM", "5"}), ({"NewC", "2"}), ({"Auto", "1"})}
                 settings.SaveSetting(pair(0), pair(1))
             Next
-            form = driver.Start()
-            Assert.Equal("COM3", form.TunerList0.SelectedItem)
-            Assert.Equal("COM5", form.TunerList1.SelectedItem)
-            Assert.False(form.chkNew.Checked)
-            Assert.True(form.chkAuto.Checked)
+            FormDriver.AssertChoices(driver.Start(), "COM3", "COM5", False, True)
         End Using
     End Sub
 End Class

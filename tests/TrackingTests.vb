@@ -57,11 +57,7 @@ Public Class RunTests
             Assert.Null(driver.Click(form.butRun))
             Assert.Equal({"Tuner0COM=5", "Tuner1COM=3", "Using2=1", "NewC=2", "Auto=1"}, IO.File.ReadAllLines(FormDriver.SettingsFile))
             form.butStop.PerformClick()
-            form = driver.Start()
-            Assert.Equal("COM5", form.TunerList0.SelectedItem)
-            Assert.Equal("COM3", form.TunerList1.SelectedItem)
-            Assert.False(form.chkNew.Checked)
-            Assert.True(form.chkAuto.Checked)
+            FormDriver.AssertChoices(driver.Start(), "COM5", "COM3", False, True)
         End Using
     End Sub
 
