@@ -13,6 +13,8 @@ Public Class frmMain
     Private Declare Sub CopyMemoryRead Lib "kernel32" Alias "RtlMoveMemory" (ByRef Destination As Long, ByVal Source As Int32, ByVal Length As Int32)
     Private Declare Function OpenFileMapping Lib "kernel32" Alias "OpenFileMappingA" (ByVal dwDesiredAccess As Int32, ByVal bInheritHandle As Int32, ByVal lpName As String) As Int32
     Private Declare Function MapViewOfFile Lib "kernel32" (ByVal hFileMappingObject As Int32, ByVal dwDesiredAccess As Int32, ByVal dwFileOffsetHigh As Int32, ByVal dwFileOffsetLow As Int32, ByVal dwNumberOfBytesToMap As Int32) As Int32
+    Private Declare Function UnmapViewOfFile Lib "kernel32" (ByVal lpBaseAddress As Int32) As Int32
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Int32) As Int32
 
     Dim curChan(2) As Short
     Const DEBUG As Boolean = True
@@ -67,26 +69,32 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' This writes AlwaysUseFPD = 1 under HKLM, which needs write access to that hive. A value that
-    ''' is already nonzero is left alone.
+    ''' This writes AlwaysUseFPD = 1 under HKLM, which needs write access to that hive; without it the
+    ''' failure is logged and the program starts anyway. A value that is already nonzero is left alone.
     ''' </summary>
     Private Sub regKey()
-        Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Media Center\\Service", True)
+        Try
+            Dim regKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Media Center\\Service", True)
 
-        If regKey Is Nothing Then
-            If DEBUG Then
-                TextBox1.AppendText(getTime() & ": Adding reg key")
+            If regKey Is Nothing Then
+                If DEBUG Then
+                    TextBox1.AppendText(getTime() & ": Adding reg key")
+                End If
+                regKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Media Center\\Service")
+                regKey.SetValue("AlwaysUseFPD", 1)
+                regKey.Close()
+            ElseIf regKey.GetValue("AlwaysUseFPD", 0) = 0 Then
+                If DEBUG Then
+                    TextBox1.AppendText(getTime() & ": Adding reg key")
+                End If
+                regKey.SetValue("AlwaysUseFPD", 1)
+                regKey.Close()
+            Else
+                regKey.Close()
             End If
-            regKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\Media Center\\Service")
-            regKey.SetValue("AlwaysUseFPD", 1)
-            regKey.Close()
-        ElseIf regKey.GetValue("AlwaysUseFPD", 0) = 0 Then
-            If DEBUG Then
-                TextBox1.AppendText(getTime() & ": Adding reg key")
-            End If
-            regKey.SetValue("AlwaysUseFPD", 1)
-            regKey.Close()
-        End If
+        Catch ex As Exception
+            TextBox1.AppendText(getTime() & ": " & ex.Message & System.Environment.NewLine)
+        End Try
 
     End Sub
 
@@ -207,9 +215,13 @@ Public Class frmMain
 
         Dim usingChkNew As Short
         Dim chans(2) As Short
-        ' Access 4 is FILE_MAP_READ. If the "TunerTracker" mapping does not exist, ptr stays 0 and
-        ' getChans returns Nothing.
-        ptr = MapViewOfFile(OpenFileMapping(4, 0, "TunerTracker"), 4, 0, 0, 10)
+        ' Access 4 is FILE_MAP_READ. If the "TunerTracker" mapping does not exist, ptr is 0 and
+        ' getChans returns Nothing. The view of an earlier start is unmapped first, and the handle
+        ' is closed once the view holds the mapping.
+        If ptr <> 0 Then UnmapViewOfFile(ptr)
+        Dim mapping As Int32 = OpenFileMapping(4, 0, "TunerTracker")
+        ptr = MapViewOfFile(mapping, 4, 0, 0, 10)
+        CloseHandle(mapping)
         chans = getChans
         ' When the mapping is missing, nothing is saved and Timer1 is not started.
         If chans Is Nothing Then
@@ -221,18 +233,19 @@ Public Class frmMain
             TunerList1.Enabled = False
             TunerList0.Enabled = False
             Timer1.Enabled = True
+            Timer2.Enabled = False
             GroupBox4.Enabled = True
             butTest0.Enabled = False
             butAuto.Enabled = False
             butTest1.Enabled = False
             TrayIcon.Text = "Operating Tuners"
 
-            ' Settings are saved only after a successful start. Booleans are stored as 1 for
-            ' checked and 2 for unchecked.
-            reader.SaveSetting("Tuner0COM", CStr(tunCOM(0)))
+            ' Settings are saved only after a successful start, the ports only outside monitor mode.
+            ' Booleans are stored as 1 for checked and 2 for unchecked.
+            If Not checkMon.Checked Then reader.SaveSetting("Tuner0COM", CStr(tunCOM(0)))
             If chkUse2.Checked Then
                 usingChkNew = 1
-                reader.SaveSetting("Tuner1COM", CStr(tunCOM(1)))
+                If Not checkMon.Checked Then reader.SaveSetting("Tuner1COM", CStr(tunCOM(1)))
             Else
                 usingChkNew = 2
             End If
@@ -632,7 +645,10 @@ Public Class frmMain
             Exit Sub
         End If
         Dim chans(2) As Short
-        ptr = MapViewOfFile(OpenFileMapping(4, 0, "TunerTracker"), 4, 0, 0, 10)
+        If ptr <> 0 Then UnmapViewOfFile(ptr)
+        Dim mapping As Int32 = OpenFileMapping(4, 0, "TunerTracker")
+        ptr = MapViewOfFile(mapping, 4, 0, 0, 10)
+        CloseHandle(mapping)
         chans = getChans()
         If chans Is Nothing Then
             MsgBox("TunerTracker.dll improperly installed")
@@ -658,8 +674,8 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The return value is -1 when the reply fails validation. It is 0 when an exception is caught,
-    ''' because the result is never assigned on that path.
+    ''' The return value is -1 when the reply fails validation or an exception is caught, so that a
+    ''' port that gives no channel never matches an idle tuner's 0.
     ''' </summary>
     Private Function newGetChan(ByVal SerialPort As Short, ByVal ignoreErr As Boolean) As Short
         Dim getChan(2) As Byte
@@ -685,6 +701,7 @@ Public Class frmMain
                 End If
             End With
         Catch ex As Exception
+            newGetChan = -1
             If True Then
                 TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
             End If
@@ -718,6 +735,7 @@ Public Class frmMain
                 End If
             End With
         Catch ex As Exception
+            oldGetChan = -1
             If True Then
                 TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
             End If
@@ -770,7 +788,7 @@ Public Class frmMain
                     MsgBox("Media Center not loaded")
                 End If
                 ' Run is enabled again after every failed check, so the user can start by hand
-                ' while retries go on.
+                ' while retries go on. A successful start by hand ends them.
                 butRun.Enabled = True
 
             Else

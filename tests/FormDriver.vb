@@ -66,9 +66,17 @@ Public Class FormDriver
         Return {StartStandIn("receiver", "3 245"), StartStandIn("receiver", "5 202")}
     End Function
 
-    ''' <summary>Starts the tests' own program (ChildProgram) with these arguments.</summary>
-    Public Function StartProgram(ByVal args As String) As StandIn
-        Return Track(New StandIn("mono", """" & IO.Path.Combine(Folder, "SerialController.Tests.exe") & """ " & args))
+    ''' <summary>
+    ''' Starts the tests' own program (ChildProgram) with these arguments; with a user, as that user
+    ''' from a copy in the temporary folder, which any user can read.
+    ''' </summary>
+    Public Function StartProgram(ByVal args As String, Optional ByVal user As String = Nothing) As StandIn
+        If user Is Nothing Then Return Track(New StandIn("mono", """" & IO.Path.Combine(Folder, "SerialController.Tests.exe") & """ " & args))
+        Dim copy As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        For Each file As String In IO.Directory.GetFiles(Folder)
+            IO.File.Copy(file, IO.Path.Combine(copy, IO.Path.GetFileName(file)))
+        Next
+        Return Track(New StandIn("runuser", "-u " & user & " -- mono """ & IO.Path.Combine(copy, "SerialController.Tests.exe") & """ " & args))
     End Function
 
     Private Function Track(ByVal standIn As StandIn) As StandIn

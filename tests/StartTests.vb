@@ -12,6 +12,15 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub StartWithoutRightsToTheMachineHiveShowsTheFormAndLogsTheFailure()
+        Using driver As New FormDriver
+            Dim line As String = driver.StartProgram("", "nobody").WaitForLine(Function(l) l.StartsWith("state=Normal"))
+            Assert.Matches("log=.*: Adding reg key.*: .+", line)
+            Assert.Null(Registry.LocalMachine.OpenSubKey(FormDriver.ServiceKey))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BothListsShowThePortsThatAreThere()
         Using driver As New FormDriver
             driver.StartReceivers()
