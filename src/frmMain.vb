@@ -215,13 +215,8 @@ Public Class frmMain
 
         Dim usingChkNew As Short
         Dim chans(2) As Short
-        ' Access 4 is FILE_MAP_READ. If the "TunerTracker" mapping does not exist, ptr is 0 and
-        ' getChans returns Nothing. The view of an earlier start is unmapped first, and the handle
-        ' is closed once the view holds the mapping.
-        If ptr <> 0 Then UnmapViewOfFile(ptr)
-        Dim mapping As Int32 = OpenFileMapping(4, 0, "TunerTracker")
-        ptr = MapViewOfFile(mapping, 4, 0, 0, 10)
-        CloseHandle(mapping)
+        ' If the "TunerTracker" mapping does not exist, ptr is 0 and getChans returns Nothing.
+        Call mapTunerTracker()
         chans = getChans
         ' When the mapping is missing, nothing is saved and Timer1 is not started.
         If chans Is Nothing Then
@@ -287,6 +282,18 @@ Public Class frmMain
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Call processChan()
 
+    End Sub
+
+    ''' <summary>
+    ''' Maps a view of "TunerTracker" to ptr, which is 0 when the mapping does not exist. Access 4 is
+    ''' FILE_MAP_READ. The view of an earlier call is unmapped first, and the handle is closed once the
+    ''' view holds the mapping.
+    ''' </summary>
+    Private Sub mapTunerTracker()
+        If ptr <> 0 Then UnmapViewOfFile(ptr)
+        Dim mapping As Int32 = OpenFileMapping(4, 0, "TunerTracker")
+        ptr = MapViewOfFile(mapping, 4, 0, 0, 10)
+        CloseHandle(mapping)
     End Sub
 
     ''' <summary>
@@ -645,10 +652,7 @@ Public Class frmMain
             Exit Sub
         End If
         Dim chans(2) As Short
-        If ptr <> 0 Then UnmapViewOfFile(ptr)
-        Dim mapping As Int32 = OpenFileMapping(4, 0, "TunerTracker")
-        ptr = MapViewOfFile(mapping, 4, 0, 0, 10)
-        CloseHandle(mapping)
+        Call mapTunerTracker()
         chans = getChans()
         If chans Is Nothing Then
             MsgBox("TunerTracker.dll improperly installed")
