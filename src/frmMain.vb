@@ -448,9 +448,7 @@ Public Class frmMain
 
             End With
         Catch ex As Exception
-            If True Then
-                Me.TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
-            End If
+            Me.TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
         Finally
             ' The port is closed on every path, including when it was found busy and never opened.
             serial.Close()
@@ -514,9 +512,7 @@ Public Class frmMain
 
             End With
         Catch ex As Exception
-            If True Then
-                Me.TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
-            End If
+            Me.TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
         Finally
             serial.Close()
         End Try
@@ -527,9 +523,7 @@ Public Class frmMain
         If inputStream.GetLength(0) = 1 And (inputStream(0) = &HF0 Or inputStream(0) = &HF2 Or inputStream(0) = &HF4) Then
             Return True
         End If
-        If True Then
-            Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0) & System.Environment.NewLine)
-        End If
+        Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0) & System.Environment.NewLine)
         Return False
     End Function
 
@@ -548,16 +542,14 @@ Public Class frmMain
         If inputStream.GetLength(0) = 1 And inputStream(0) = &HF0 Then
             Return True
         End If
-        If True Then
-            Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0).ToString("x3") & System.Environment.NewLine)
-        End If
+        Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0).ToString("x3") & System.Environment.NewLine)
         Return False
     End Function
     Private Function newValidGet(ByVal inputStream() As Byte, Optional ByVal ignoreErr As Boolean = False) As Boolean
         If inputStream.GetLength(0) = 6 And inputStream(0) = &HF0 Then
             Return True
         End If
-        If (ignoreErr = False) And True Then
+        If ignoreErr = False Then
             Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0).ToString("x3") & System.Environment.NewLine)
         End If
         Return False
@@ -567,7 +559,7 @@ Public Class frmMain
         If inputStream.GetLength(0) = 4 And inputStream(0) = &HF0 Then
             Return True
         End If
-        If (ignoreErr = False) And True Then
+        If ignoreErr = False Then
             Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0) & System.Environment.NewLine)
         End If
         Return False
@@ -577,9 +569,7 @@ Public Class frmMain
         If inputStream.GetLength(0) = 1 And inputStream(0) = &HF4 Then
             Return True
         End If
-        If True Then
-            Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0) & System.Environment.NewLine)
-        End If
+        Me.TextBox1.AppendText(getTime() & ": Bad Command: " & inputStream(0) & System.Environment.NewLine)
         Return False
     End Function
 
@@ -706,9 +696,7 @@ Public Class frmMain
             End With
         Catch ex As Exception
             newGetChan = -1
-            If True Then
-                TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
-            End If
+            TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
         Finally
             serial.Close()
         End Try
@@ -740,9 +728,7 @@ Public Class frmMain
             End With
         Catch ex As Exception
             oldGetChan = -1
-            If True Then
-                TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
-            End If
+            TextBox1.AppendText(getTime() & ": " & ex.ToString & System.Environment.NewLine)
         Finally
             serial.Close()
         End Try
@@ -782,9 +768,7 @@ Public Class frmMain
             Dim mchwnd As Long
             mchwnd = FindWindow("eHome Render Window", "Media Center")
             If mchwnd = 0 Then
-                If True Then
-                    TextBox1.AppendText(getTime() & ": Media Center not yet loaded")
-                End If
+                TextBox1.AppendText(getTime() & ": Media Center not yet loaded")
                 If loadCount < loadRetry Then
                     loadCount += 1
                 Else
