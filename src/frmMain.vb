@@ -382,7 +382,7 @@ Public Class frmMain
     Private Sub newChangeChannel(ByVal SerialPort As Short, ByVal newchan As Short)
 
         Dim i, n As Integer
-        Dim success, ignore As Boolean
+        Dim success, turnedOn As Boolean
         Dim [on](2) As Byte
         [on](0) = &HFA
         [on](1) = &H82
@@ -419,7 +419,7 @@ Public Class frmMain
                     If success Then
                         'Flush stream
                         .ClearInputBuffer()
-                        ignore = True
+                        turnedOn = True
                         Exit For
                     End If
                     'timeout before next try
@@ -427,7 +427,7 @@ Public Class frmMain
                 Next
                 ' No channel command is sent unless power-on was acknowledged. The exception goes
                 ' to the log, and Finally closes the port.
-                If Not ignore Then
+                If Not turnedOn Then
                     Throw New Exception("Failed to turn on")
                 End If
 
@@ -459,7 +459,7 @@ Public Class frmMain
 
     Private Sub oldChangeChannel(ByVal SerialPort As Short, ByVal newchan As Short)
         Dim i, n As Integer
-        Dim success, ignore As Boolean
+        Dim success, turnedOn As Boolean
         Dim [on](2) As Byte
         [on](0) = &HFA
         [on](1) = &H2
@@ -487,13 +487,13 @@ Public Class frmMain
                     If success Then
                         'Flush stream
                         .ClearInputBuffer()
-                        ignore = True
+                        turnedOn = True
                         Exit For
                     End If
                     'timeout before next try
                     System.Threading.Thread.Sleep(500)
                 Next
-                If Not ignore Then
+                If Not turnedOn Then
                     Throw New Exception("Failed to turn on")
                 End If
 
