@@ -574,7 +574,7 @@ Public Class frmMain
     End Function
 
     Private Sub butTest0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butTest0.Click
-        Dim Tune0 As Object
+        Dim Tune0 As Short
         If Not TunerList0.SelectedItem Is Nothing Then
             MsgBox("Selected Tuenr is going to channel 123")
             Tune0 = Short.Parse(TunerList0.SelectedItem.ToString.Substring(3))
@@ -582,12 +582,12 @@ Public Class frmMain
             MsgBox("Select a COM port for tuner 1")
             Exit Sub
         End If
-        changeChannel(CShort(Tune0), 123)
+        changeChannel(Tune0, 123)
 
     End Sub
 
     Private Sub butTest1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butTest1.Click
-        Dim Tune1 As Object
+        Dim Tune1 As Short
         If Not TunerList1.SelectedItem Is Nothing Then
             MsgBox("Selected Tuenr is going to channel 123")
             Tune1 = Short.Parse(TunerList1.SelectedItem.ToString.Substring(3))
@@ -595,7 +595,7 @@ Public Class frmMain
             MsgBox("Select a COM port for tuner 2")
             Exit Sub
         End If
-        changeChannel(CShort(Tune1), 123)
+        changeChannel(Tune1, 123)
     End Sub
 
     Private Sub chkUse2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkUse2.CheckedChanged
